@@ -94,8 +94,15 @@ Public Class Crypt
 #End Region
 
     Public Class AES
+        ' Key placeholder (128-bit)
+        Private Shared KEY_128() As Byte = {&H10, &H20, &H30, &H40, &H50, &H60, &H70, &H80, &H90, &HA0, &HB0, &HC0, &HD0, &HE0, &HF0, &H0}
+        Private Shared IV_128() As Byte = {&H0, &H1, &H2, &H3, &H4, &H5, &H6, &H7, &H8, &H9, &HA, &HB, &HC, &HD, &HE, &HF}
         Public Function Ecrypt____TODO(inStr As String) As String
-            Return Nothing
+            If inStr = "" Then Return ""
+
+            Dim cryptoProvAES As System.Security.Cryptography.Aes = System.Security.Cryptography.Aes.Create()
+            Dim inBuff As Byte() = System.Text.Encoding.UTF8.GetBytes(inStr)
+            Return Convert.ToBase64String(cryptoProvAES.CreateEncryptor(KEY_128, IV_128).TransformFinalBlock(inBuff, 0, inBuff.Length))
         End Function
     End Class
 
@@ -247,6 +254,11 @@ Public Class Crypt
     End Class
 
     Public Class XOREncrypt
+        Shared Sub New()
+            ' Chr and Asc use the ANSI code page, which .NET holds only once registered
+            System.Text.Encoding.RegisterProvider(System.Text.CodePagesEncodingProvider.Instance)
+        End Sub
+
         ' Simple Substitution Cipher
         Public Shared Function XOR_encrypt(inString As String, key As String) As String
 
@@ -254,7 +266,7 @@ Public Class Crypt
             Dim _key As Integer = 0
 
             For i As Integer = 0 To key.Length - 1
-                _key += Asc(key.Substring(i, 1))
+                _key = (_key + Asc(key.Substring(i, 1))) Mod 256
             Next
 
             For i As Integer = 1 To Len(inString)
