@@ -13,7 +13,7 @@ Module Program
         Console.WriteLine($"MD5:         {Crypt.MD5.MD5Hash(plainText)}")
         Dim xored As String = Crypt.XOREncrypt.XOR_encrypt(plainText, key)
         Console.WriteLine($"XOR:         {Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(xored))} -> {Crypt.XOREncrypt.XOR_encrypt(xored, key)}")
-        ' BlowFish works in place on whole 8-byte blocks: the plainText's bytes padded with zeros
+        ' BlowFish works in place on whole 8-byte blocks: the text's bytes padded with zeros
         Dim block(((bytes.Length + 7) \ 8) * 8 - 1) As Byte
         bytes.CopyTo(block, 0)
         Dim bf As Byte() = Crypt.BlowFish.Encrypt(block, key)

@@ -1,5 +1,5 @@
 ' Blowfish for Crypt.BlowFish: the buffer is encrypted or decrypted in place, 8-byte block by block,
-' by BouncyCastle's Blowfish engine. A partial block or an empty key raises.
+' by BouncyCastle's Blowfish engine. A partial block, or a key outside 4 to 56 bytes, raises.
 Public Class Blowfish
     Private Key As Byte()
 
