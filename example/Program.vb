@@ -17,8 +17,8 @@ Module Program
         Dim block(((bytes.Length + 7) \ 8) * 8 - 1) As Byte
         bytes.CopyTo(block, 0)
         Dim bf As Byte() = Crypt.BlowFish.Encrypt(block, key)
-        If bf Is Nothing Then
-            Console.WriteLine("BlowFish:    nothing (the key must be 4 to 56 bytes)")
+        If bf.Length = 0 Then
+            Console.WriteLine("BlowFish:    empty (the key must be 4 to 56 bytes)")
         Else
             Console.WriteLine($"BlowFish:    {Convert.ToBase64String(bf)} -> {Text.Encoding.UTF8.GetString(Crypt.BlowFish.Decrypt(bf, key)).TrimEnd(Chr(0))}")
         End If

@@ -1,5 +1,5 @@
 ' Blowfish for Crypt.BlowFish: the buffer is encrypted or decrypted in place, 8-byte block by block,
-' by BouncyCastle's Blowfish engine. A partial block, or a key outside 4 to 56 bytes, raises.
+' by BouncyCastle's Blowfish engine. A partial block, or a key outside 4 to 56 bytes, raises before the buffer is changed.
 Public Class Blowfish
     Private Key As Byte()
 
@@ -22,6 +22,7 @@ Public Class Blowfish
     Private Sub Transform(bytes As Byte(), encrypt As Boolean)
         Dim Engine As New Org.BouncyCastle.Crypto.Engines.BlowfishEngine
         Engine.Init(encrypt, New Org.BouncyCastle.Crypto.Parameters.KeyParameter(Key))
+        If bytes.Length Mod 8 <> 0 Then Throw New ArgumentException("Blowfish takes whole 8-byte blocks", NameOf(bytes))
         For i As Integer = 0 To bytes.Length - 1 Step 8
             Engine.ProcessBlock(bytes, i, bytes, i)
         Next

@@ -286,7 +286,7 @@ Public Class Crypt
         ''' <returns>Decrypted byte array or Empty byte array</returns>
         ''' <remarks></remarks>
         Public Shared Function Decrypt(inBytes As Byte(), saltKey As String) As Byte()
-            Dim outBytes() As Byte = Nothing
+            Dim outBytes() As Byte = {}
             Dim bf As HelpersBrileVia.Blowfish = New HelpersBrileVia.Blowfish
 
             Try
@@ -315,7 +315,7 @@ Public Class Crypt
         ''' <returns>Encrypted byte array or Empty byte array</returns>
         ''' <remarks></remarks>
         Public Shared Function Encrypt(inBytes As Byte(), saltKey As String) As Byte()
-            Dim outBytes() As Byte = Nothing
+            Dim outBytes() As Byte = {}
             Dim bf As HelpersBrileVia.Blowfish = New HelpersBrileVia.Blowfish
 
             Try
@@ -355,14 +355,14 @@ Public Class Crypt
             Dim comTools As New NinjaTools.NinjaComTools
             Dim outBuff(inBuff.Length - 1) As Byte
             Dim result As Boolean = comTools.EncryptBuffer(inBuff, outBuff, salt, NinjaTools.BufferCryptType.bctBlowFish)
-            Return outBuff
+            Return If(result, outBuff, New Byte() {})
         End Function
 
         Public Shared Function DecryptBuffer(ByVal inBuff() As Byte, salt As String) As Byte()
             Dim comTools As New NinjaTools.NinjaComTools
             Dim outBuff(inBuff.Length - 1) As Byte
             Dim result As Boolean = comTools.DecryptBuffer(inBuff, outBuff, salt, NinjaTools.BufferCryptType.bctBlowFish)
-            Return outBuff
+            Return If(result, outBuff, New Byte() {})
         End Function
     End Class
 

@@ -54,8 +54,10 @@ Public Class CryptTests
     End Sub
 
     <Fact>
-    Public Sub BlowFishGivesNothingForAPartialBlock()
-        Assert.Null(Crypt.BlowFish.Encrypt(New Byte(4) {}, "secretkey"))
+    Public Sub BlowFishGivesAnEmptyArrayAndLeavesTheBufferForAPartialBlock()
+        Dim buffer As Byte() = {1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12}
+        Assert.Empty(Crypt.BlowFish.Encrypt(buffer, "secretkey"))
+        Assert.Equal(New Byte() {1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12}, buffer)
     End Sub
 
     <Fact>
