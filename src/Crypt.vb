@@ -4,23 +4,23 @@ Public Class Crypt
     Public Class DgTools____OBSOLETE
         Public Shared Function DgEncryptBuffer(BufIn As Byte(), BufOut As Byte(), Salt As String) As Boolean
 
-            Dim Size1 As Integer = BufIn.Length()
-            Dim Size2 As Integer = BufOut.Length()
+            Dim SizeIn As Integer = BufIn.Length()
+            Dim SizeOut As Integer = BufOut.Length()
 
             Dim Result As Boolean = False
 
-            If (Size1 > 0) And (Size1 = Size2) Then
+            If (SizeIn > 0) And (SizeIn = SizeOut) Then
                 ' Allocate the unmanaged memory
-                Dim IntPtrIn As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(Size1)
-                Dim IntPtrOut As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(Size1)
+                Dim IntPtrIn As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(SizeIn)
+                Dim IntPtrOut As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(SizeIn)
                 Dim IntPtrSalt As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(Salt)
                 ' Copy the byte array to the unmanaged memory
                 Runtime.InteropServices.Marshal.Copy(BufIn, 0, IntPtrIn, BufIn.Length)
 
-                Result = DgDllImporter.DgDllEncryptBuffer(IntPtrIn, IntPtrOut, Size1, IntPtrSalt)
+                Result = DgDllImporter.DgDllEncryptBuffer(IntPtrIn, IntPtrOut, SizeIn, IntPtrSalt)
 
                 ' Copy the unmanaged memory to the byte array
-                Runtime.InteropServices.Marshal.Copy(IntPtrOut, BufOut, 0, Size1)
+                Runtime.InteropServices.Marshal.Copy(IntPtrOut, BufOut, 0, SizeIn)
 
                 ' Free the unmanaged memory.
                 Runtime.InteropServices.Marshal.FreeHGlobal(IntPtrIn)
@@ -32,23 +32,23 @@ Public Class Crypt
         End Function
 
         Public Shared Function DgDecryptBuffer(BufIn As Byte(), BufOut As Byte(), Salt As String) As Boolean
-            Dim Size1 As Integer = BufIn.Length()
-            Dim Size2 As Integer = BufOut.Length()
+            Dim SizeIn As Integer = BufIn.Length()
+            Dim SizeOut As Integer = BufOut.Length()
 
             Dim Result As Boolean = False
 
-            If (Size1 > 0) And (Size1 = Size2) Then
+            If (SizeIn > 0) And (SizeIn = SizeOut) Then
                 ' Allocate the unmanaged memory
-                Dim IntPtrIn As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(Size1)
-                Dim IntPtrOut As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(Size1)
+                Dim IntPtrIn As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(SizeIn)
+                Dim IntPtrOut As IntPtr = Runtime.InteropServices.Marshal.AllocHGlobal(SizeIn)
                 Dim IntPtrSalt As IntPtr = Runtime.InteropServices.Marshal.StringToHGlobalAnsi(Salt)
                 ' Copy the byte array to the unmanaged memory
                 Runtime.InteropServices.Marshal.Copy(BufIn, 0, IntPtrIn, BufIn.Length)
 
-                Result = DgDllImporter.DgDllDecryptBuffer(IntPtrIn, IntPtrOut, Size1, IntPtrSalt)
+                Result = DgDllImporter.DgDllDecryptBuffer(IntPtrIn, IntPtrOut, SizeIn, IntPtrSalt)
 
                 ' Copy the unmanaged memory to the byte array
-                Runtime.InteropServices.Marshal.Copy(IntPtrOut, BufOut, 0, Size1)
+                Runtime.InteropServices.Marshal.Copy(IntPtrOut, BufOut, 0, SizeIn)
 
                 ' Free the unmanaged memory.
                 Runtime.InteropServices.Marshal.FreeHGlobal(IntPtrIn)
