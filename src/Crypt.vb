@@ -342,13 +342,13 @@ Public Class Crypt
 
     Public Class NinjaToolsXWCG
         Public Shared Function EncryptString(PlainStr As String, SaltKey As String) As String
-            Dim CT As New NinjaTools.NinjaComTools
-            Return CT.EncryptString(PlainStr, SaltKey)
+            Dim comTools As New NinjaTools.NinjaComTools
+            Return comTools.EncryptString(PlainStr, SaltKey)
         End Function
 
         Public Shared Function DecryptString(EncryptedStr As String, SaltKey As String) As String
-            Dim CT As New NinjaTools.NinjaComTools
-            Return CT.DecryptString(EncryptedStr, SaltKey)
+            Dim comTools As New NinjaTools.NinjaComTools
+            Return comTools.DecryptString(EncryptedStr, SaltKey)
         End Function
 
         Public Shared Function EncryptBuffer(ByVal inBuff() As Byte, salt As String) As Byte()
